@@ -175,7 +175,7 @@ Public Class frmWB
             End If
             ' The request id is the text after "request_id_list=" in the URL.
             Dim requestID = findTextBefoeAfterString(WebBrowser1.Document.Url.ToString, "after", "request_id_list=")
-            pr.WebBrowserPages.Navigate("https://docline.gov/docline/requests/library/" & libName & "/borrowing/search/?request_info=" & requestID)
+            pr.WebBrowserPages.Navigate(GetSetting("QuickDOC", "NLM", "DOCLINE_HTTP", "https://docline.gov/") & "docline/requests/library/" & libName & "/borrowing/search/?request_info=" & requestID)
 
             lblMsg.Visible = True
             lblMsg.Text = "Receipt Saved For QuickDoc In " & gstrBorrowFolder
