@@ -18,7 +18,7 @@ Module modGlobals
 
     Public Sub logErr(ByVal msg As String)
         Try
-            IO.File.AppendAllText(IO.Path.Combine(Application.StartupPath, "QDPortalErrors.log"), DateTime.Now.ToString("s") & " " & msg & Environment.NewLine)
+            IO.File.AppendAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "QDPortalErrors.log"), DateTime.Now.ToString("s") & " " & msg & Environment.NewLine)
         Catch ex As Exception
         End Try
     End Sub

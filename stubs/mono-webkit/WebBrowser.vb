@@ -1,0 +1,192 @@
+' STAND-IN: a plain browser engine for Mono's Windows Forms WebBrowser control, loaded by Mono
+' when MONO_BROWSER_ENGINE=webkit. It renders nothing: it loads about:blank, file:// and http://
+' pages, parses them with HtmlAgilityPack and raises the load events at once. Members that Mono's
+' Windows Forms does not call for this program throw NotSupportedException.
+Imports System.Net
+Imports System.Runtime.Remoting
+Imports System.Runtime.Remoting.Activation
+Imports System.Runtime.Remoting.Messaging
+Imports System.Runtime.Remoting.Proxies
+
+Namespace Mono.WebKit
+    ''' <summary>
+    ''' The engine that Mono creates by this name. Visual Basic can't declare IWebBrowser's
+    ''' CreateNewWindow event, whose handler returns a value, so the class is handed out as a
+    ''' proxy that passes each IWebBrowser call on to an Engine.
+    ''' </summary>
+    <EngineProxy>
+    Public Class WebBrowser
+        Inherits ContextBoundObject
+    End Class
+
+    Public Class EngineProxyAttribute
+        Inherits ProxyAttribute
+        Public Overrides Function CreateInstance(serverType As Type) As MarshalByRefObject
+            Return CType(New EngineProxy(serverType).GetTransparentProxy(), MarshalByRefObject)
+        End Function
+    End Class
+
+    Public Class EngineProxy
+        Inherits RealProxy
+        Implements IRemotingTypeInfo
+
+        Private ReadOnly target As New Engine()
+
+        Public Sub New(serverType As Type)
+            MyBase.New(serverType)
+        End Sub
+
+        ' Calls go to the Engine member of the same name and signature. Events that the Engine never
+        ' raises are not kept; any other member it lacks throws NotSupportedException.
+        Public Overrides Function Invoke(msg As IMessage) As IMessage
+            If TypeOf msg Is IConstructionCallMessage Then Return New Constructed()
+            Dim callMessage As IMethodCallMessage = CType(msg, IMethodCallMessage)
+            Dim method As Reflection.MethodInfo = GetType(Engine).GetMethod(callMessage.MethodName, CType(callMessage.MethodSignature, Type()))
+            If method Is Nothing AndAlso (callMessage.MethodName.StartsWith("add_") OrElse callMessage.MethodName.StartsWith("remove_")) Then
+                Return New ReturnMessage(Nothing, Nothing, 0, Nothing, callMessage)
+            ElseIf method Is Nothing Then
+                Return New ReturnMessage(New NotSupportedException(callMessage.MethodName), callMessage)
+            End If
+            Try
+                Return New ReturnMessage(method.Invoke(target, callMessage.Args), Nothing, 0, Nothing, callMessage)
+            Catch ex As Reflection.TargetInvocationException
+                Return New ReturnMessage(ex.InnerException, callMessage)
+            End Try
+        End Function
+
+        Public Function CanCastTo(fromType As Type, o As Object) As Boolean Implements IRemotingTypeInfo.CanCastTo
+            Return fromType Is GetType(IWebBrowser) OrElse fromType.IsAssignableFrom(GetType(WebBrowser))
+        End Function
+        Public Property TypeName As String Implements IRemotingTypeInfo.TypeName
+    End Class
+
+    ''' <summary>
+    ''' The answer to the proxy's construction call: Mono reads only that nothing failed.
+    ''' </summary>
+    Public Class Constructed
+        Implements IConstructionReturnMessage
+        Public ReadOnly Property Properties As IDictionary Implements IMessage.Properties
+        Public ReadOnly Property Count As Integer Implements IMethodMessage.ArgCount, IMethodReturnMessage.OutArgCount
+        Public ReadOnly Property Values As Object() Implements IMethodMessage.Args, IMethodReturnMessage.OutArgs
+        Public ReadOnly Property HasVarArgs As Boolean Implements IMethodMessage.HasVarArgs
+        Public ReadOnly Property LogicalCallContext As LogicalCallContext Implements IMethodMessage.LogicalCallContext
+        Public ReadOnly Property MethodBase As Reflection.MethodBase Implements IMethodMessage.MethodBase
+        Public ReadOnly Property Text As String Implements IMethodMessage.MethodName, IMethodMessage.TypeName, IMethodMessage.Uri
+        Public ReadOnly Property Value As Object Implements IMethodMessage.MethodSignature, IMethodReturnMessage.ReturnValue
+        Public ReadOnly Property Failure As System.Exception Implements IMethodReturnMessage.Exception
+        Public Function GetArg(index As Integer) As Object Implements IMethodMessage.GetArg, IMethodReturnMessage.GetOutArg
+            Return Nothing
+        End Function
+        Public Function GetArgName(index As Integer) As String Implements IMethodMessage.GetArgName, IMethodReturnMessage.GetOutArgName
+            Return Nothing
+        End Function
+    End Class
+
+    Public Class Engine
+        Implements INavigation
+
+        Private currentDocument As Document
+        Private ReadOnly currentWindow As New Window(Me)
+
+        Public Function Load(handle As IntPtr, width As Integer, height As Integer) As Boolean
+            Return True
+        End Function
+
+        ' Called by Windows Forms on resize, focus and dispose: nothing to do without a renderer.
+        Public Sub Resize(width As Integer, height As Integer)
+        End Sub
+        Public Sub Activate()
+        End Sub
+        Public Sub Deactivate()
+        End Sub
+        Public Sub FocusOut()
+        End Sub
+        Public Sub Shutdown()
+        End Sub
+        Public Sub FocusIn(focus As FocusOption)
+        End Sub
+
+        Public ReadOnly Property Document As IDocument
+            Get
+                Return currentDocument
+            End Get
+        End Property
+        Public ReadOnly Property Window As IWindow
+            Get
+                Return currentWindow
+            End Get
+        End Property
+        Public ReadOnly Property Navigation As INavigation
+            Get
+                Return Me
+            End Get
+        End Property
+        Public ReadOnly Property Initialized As Boolean
+            Get
+                Return True
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Loads the page, then raises LoadStarted, LoadCommited and LoadFinished before it returns.
+        ''' A page that fails to load finishes as a short page that says why.
+        ''' </summary>
+        Public Sub Go(url As String) Implements INavigation.Go
+            Dim started As New LoadStartedEventArgs(url, "")
+            RaiseEvent LoadStarted(Me, started)
+            If started.Cancel Then Return
+            Dim html As String
+            Try
+                If url = "about:blank" Then
+                    html = "<html><head></head><body></body></html>"
+                ElseIf url.StartsWith("file:", StringComparison.OrdinalIgnoreCase) Then
+                    html = IO.File.ReadAllText(New Uri(url).LocalPath)
+                Else
+                    Using client As New WebClient()
+                        client.Encoding = Text.Encoding.UTF8
+                        html = client.DownloadString(url)
+                    End Using
+                End If
+            Catch ex As System.Exception
+                html = "<html><body><p>The page could not be loaded: " & WebUtility.HtmlEncode(ex.Message) & "</p></body></html>"
+            End Try
+            currentDocument = New Document(html, url, currentWindow)
+            RaiseEvent LoadCommited(Me, New LoadCommitedEventArgs(url))
+            RaiseEvent LoadFinished(Me, New LoadFinishedEventArgs(url))
+        End Sub
+
+        Public Event LoadStarted As LoadStartedEventHandler
+        Public Event LoadCommited As LoadCommitedEventHandler
+        Public Event LoadFinished As LoadFinishedEventHandler
+
+        ' Not used by this program: each group below throws.
+        Public Function NotSupportedStep() As Boolean Implements INavigation.Back, INavigation.Forward
+            Throw New NotSupportedException()
+        End Function
+        Public Sub NotSupported() Implements INavigation.Home, INavigation.Reload, INavigation.Stop
+            Throw New NotSupportedException()
+        End Sub
+        Public Sub NotSupported(index As Integer) Implements INavigation.Go
+            Throw New NotSupportedException()
+        End Sub
+        Public Sub NotSupported(index As Integer, relative As Boolean) Implements INavigation.Go
+            Throw New NotSupportedException()
+        End Sub
+        Public Sub NotSupported(url As String, flags As LoadFlags) Implements INavigation.Go
+            Throw New NotSupportedException()
+        End Sub
+        Public Sub NotSupported(option1 As ReloadOption) Implements INavigation.Reload
+            Throw New NotSupportedException()
+        End Sub
+        Public ReadOnly Property NotSupportedFlag As Boolean Implements INavigation.CanGoBack, INavigation.CanGoForward
+            Get
+                Throw New NotSupportedException()
+            End Get
+        End Property
+        Public ReadOnly Property HistoryCount As Integer Implements INavigation.HistoryCount
+            Get
+                Throw New NotSupportedException()
+            End Get
+        End Property
+    End Class
+End Namespace
