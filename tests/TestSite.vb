@@ -2,17 +2,15 @@ Imports System.Net
 
 ''' <summary>
 ''' Serves the pages under pages/ on 127.0.0.1, keeps the paths asked for, and gives each test
-''' empty settings and an empty data folder.
+''' empty settings, an empty data folder and the "C:\Users\" folder that frmPortalSetup lists.
 ''' </summary>
 Public Module TestSite
     Public ReadOnly Requests As New List(Of String)
     Public BaseUrl As String
     Public DataFolder As String
     Private listener As HttpListener
-    Private ReadOnly routes As New Dictionary(Of String, String) From {
-        {"/docline/requests/library/LIB/borrowing/search/", "search.html"},
-        {"/docline/requests/library/LIB/borrowing/88/printer_friendly/", "borrow.html"},
-        {"/docline/requests/library/LIB/lending/77/printer_friendly/", "lend.html"}}
+    ' Page text by path; a test may add a changed copy of a page under another path.
+    Public ReadOnly Routes As New Dictionary(Of String, String)
 
     Public Sub Fresh()
         If listener Is Nothing Then
@@ -34,6 +32,11 @@ Public Module TestSite
         Directory.CreateDirectory(DataFolder)
         SaveSetting("QuickDOC", "NLM", "MyCDrive", DataFolder & "/")
         SaveSetting("QuickDOC", "NLM", "DOCLINE_HTTP", BaseUrl)
+        Routes.Clear()
+        Routes("/docline/requests/library/LIB/borrowing/search/") = Page("search.html")
+        Routes("/docline/requests/library/LIB/borrowing/88/printer_friendly/") = Page("borrow.html")
+        Routes("/docline/requests/library/LIB/lending/77/printer_friendly/") = Page("lend.html")
+        Directory.CreateDirectory("C:\Users\")
         resultPagesProcessed.Clear()
         recieptsProcessed.Clear()
         Requests.Clear()
@@ -46,10 +49,10 @@ Public Module TestSite
             SyncLock Requests
                 Requests.Add(context.Request.Url.PathAndQuery)
             End SyncLock
-            Dim page As String = Nothing
+            Dim html As String = Nothing
             Dim body As Byte() = {}
-            If routes.TryGetValue(context.Request.Url.AbsolutePath, page) Then
-                body = File.ReadAllBytes(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "pages", page))
+            If Routes.TryGetValue(context.Request.Url.AbsolutePath, html) Then
+                body = Text.Encoding.UTF8.GetBytes(html)
             Else
                 context.Response.StatusCode = 404
             End If
@@ -57,6 +60,10 @@ Public Module TestSite
             context.Response.Close()
         Loop
     End Sub
+
+    Public Function Page(name As String) As String
+        Return File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "pages", name))
+    End Function
 
     Public Function Url(page As String) As String
         Return BaseUrl & "docline/requests/library/LIB/" & page
