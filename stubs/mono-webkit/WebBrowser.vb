@@ -1,7 +1,9 @@
 ' STAND-IN: a plain browser engine for Mono's Windows Forms WebBrowser control, loaded by Mono
 ' when MONO_BROWSER_ENGINE=webkit. It renders nothing: it loads about:blank, file:// and http://
-' pages, parses them with HtmlAgilityPack and raises the load events at once. Members that Mono's
-' Windows Forms does not call for this program throw NotSupportedException.
+' pages, parses them with HtmlAgilityPack and raises the load events at once. Each class holds only
+' the members that Mono's Windows Forms calls for this program; EngineProxy hands it out as the
+' Mono.WebBrowser interface it stands for, and every other member of that interface throws
+' NotSupportedException.
 Imports System.Net
 Imports System.Runtime.Remoting
 Imports System.Runtime.Remoting.Activation
@@ -10,9 +12,9 @@ Imports System.Runtime.Remoting.Proxies
 
 Namespace Mono.WebKit
     ''' <summary>
-    ''' The engine that Mono creates by this name. Visual Basic can't declare IWebBrowser's
-    ''' CreateNewWindow event, whose handler returns a value, so the class is handed out as a
-    ''' proxy that passes each IWebBrowser call on to an Engine.
+    ''' The engine that Mono creates by this name and uses as an IWebBrowser. Visual Basic can't
+    ''' declare IWebBrowser's CreateNewWindow event, whose handler returns a value, so the class is
+    ''' handed out as a proxy to an Engine.
     ''' </summary>
     <EngineProxy>
     Public Class WebBrowser
@@ -22,7 +24,7 @@ Namespace Mono.WebKit
     Public Class EngineProxyAttribute
         Inherits ProxyAttribute
         Public Overrides Function CreateInstance(serverType As Type) As MarshalByRefObject
-            Return CType(New EngineProxy(serverType).GetTransparentProxy(), MarshalByRefObject)
+            Return CType(New EngineProxy(serverType, GetType(IWebBrowser), New Engine()).GetTransparentProxy(), MarshalByRefObject)
         End Function
     End Class
 
@@ -30,18 +32,25 @@ Namespace Mono.WebKit
         Inherits RealProxy
         Implements IRemotingTypeInfo
 
-        Private ReadOnly target As New Engine()
+        Private ReadOnly presentedAs As Type
+        Private ReadOnly target As Object
 
-        Public Sub New(serverType As Type)
-            MyBase.New(serverType)
+        Public Sub New(proxiedType As Type, presentedAs As Type, target As Object)
+            MyBase.New(proxiedType)
+            Me.presentedAs = presentedAs
+            Me.target = target
         End Sub
 
-        ' Calls go to the Engine member of the same name and signature. Events that the Engine never
-        ' raises are not kept; any other member it lacks throws NotSupportedException.
+        Public Shared Function Present(presentedAs As Type, target As Object) As Object
+            Return New EngineProxy(presentedAs, presentedAs, target).GetTransparentProxy()
+        End Function
+
+        ' A call goes to the target's member of the same name and signature. Events that the target
+        ' never raises are not kept; any other member it lacks throws NotSupportedException.
         Public Overrides Function Invoke(msg As IMessage) As IMessage
             If TypeOf msg Is IConstructionCallMessage Then Return New Constructed()
             Dim callMessage As IMethodCallMessage = CType(msg, IMethodCallMessage)
-            Dim method As Reflection.MethodInfo = GetType(Engine).GetMethod(callMessage.MethodName, CType(callMessage.MethodSignature, Type()))
+            Dim method As Reflection.MethodInfo = target.GetType().GetMethod(callMessage.MethodName, CType(callMessage.MethodSignature, Type()))
             If method Is Nothing AndAlso (callMessage.MethodName.StartsWith("add_") OrElse callMessage.MethodName.StartsWith("remove_")) Then
                 Return New ReturnMessage(Nothing, Nothing, 0, Nothing, callMessage)
             ElseIf method Is Nothing Then
@@ -55,7 +64,7 @@ Namespace Mono.WebKit
         End Function
 
         Public Function CanCastTo(fromType As Type, o As Object) As Boolean Implements IRemotingTypeInfo.CanCastTo
-            Return fromType Is GetType(IWebBrowser) OrElse fromType.IsAssignableFrom(GetType(WebBrowser))
+            Return fromType.IsAssignableFrom(presentedAs) OrElse fromType.IsAssignableFrom(GetProxiedType())
         End Function
         Public Property TypeName As String Implements IRemotingTypeInfo.TypeName
     End Class
@@ -82,9 +91,10 @@ Namespace Mono.WebKit
         End Function
     End Class
 
+    ''' <summary>
+    ''' IWebBrowser, and its INavigation.
+    ''' </summary>
     Public Class Engine
-        Implements INavigation
-
         Private currentDocument As Document
         Private ReadOnly currentWindow As New Window(Me)
 
@@ -99,31 +109,26 @@ Namespace Mono.WebKit
         End Sub
         Public Sub Deactivate()
         End Sub
+        Public Sub FocusIn(focus As FocusOption)
+        End Sub
         Public Sub FocusOut()
         End Sub
         Public Sub Shutdown()
         End Sub
-        Public Sub FocusIn(focus As FocusOption)
-        End Sub
 
         Public ReadOnly Property Document As IDocument
             Get
-                Return currentDocument
+                Return If(currentDocument Is Nothing, Nothing, CType(currentDocument.Presented, IDocument))
             End Get
         End Property
         Public ReadOnly Property Window As IWindow
             Get
-                Return currentWindow
+                Return currentWindow.Presented
             End Get
         End Property
         Public ReadOnly Property Navigation As INavigation
             Get
-                Return Me
-            End Get
-        End Property
-        Public ReadOnly Property Initialized As Boolean
-            Get
-                Return True
+                Return CType(EngineProxy.Present(GetType(INavigation), Me), INavigation)
             End Get
         End Property
 
@@ -131,7 +136,7 @@ Namespace Mono.WebKit
         ''' Loads the page, then raises LoadStarted, LoadCommited and LoadFinished before it returns.
         ''' A page that fails to load finishes as a short page that says why.
         ''' </summary>
-        Public Sub Go(url As String) Implements INavigation.Go
+        Public Sub Go(url As String)
             Dim started As New LoadStartedEventArgs(url, "")
             RaiseEvent LoadStarted(Me, started)
             If started.Cancel Then Return
@@ -158,35 +163,5 @@ Namespace Mono.WebKit
         Public Event LoadStarted As LoadStartedEventHandler
         Public Event LoadCommited As LoadCommitedEventHandler
         Public Event LoadFinished As LoadFinishedEventHandler
-
-        ' Not used by this program: each group below throws.
-        Public Function NotSupportedStep() As Boolean Implements INavigation.Back, INavigation.Forward
-            Throw New NotSupportedException()
-        End Function
-        Public Sub NotSupported() Implements INavigation.Home, INavigation.Reload, INavigation.Stop
-            Throw New NotSupportedException()
-        End Sub
-        Public Sub NotSupported(index As Integer) Implements INavigation.Go
-            Throw New NotSupportedException()
-        End Sub
-        Public Sub NotSupported(index As Integer, relative As Boolean) Implements INavigation.Go
-            Throw New NotSupportedException()
-        End Sub
-        Public Sub NotSupported(url As String, flags As LoadFlags) Implements INavigation.Go
-            Throw New NotSupportedException()
-        End Sub
-        Public Sub NotSupported(option1 As ReloadOption) Implements INavigation.Reload
-            Throw New NotSupportedException()
-        End Sub
-        Public ReadOnly Property NotSupportedFlag As Boolean Implements INavigation.CanGoBack, INavigation.CanGoForward
-            Get
-                Throw New NotSupportedException()
-            End Get
-        End Property
-        Public ReadOnly Property HistoryCount As Integer Implements INavigation.HistoryCount
-            Get
-                Throw New NotSupportedException()
-            End Get
-        End Property
     End Class
 End Namespace
