@@ -1,25 +1,13 @@
-Imports System.Text.RegularExpressions
-
 ''' <summary>
 ''' The receipt jobs, through frmPortal, frmWB and ParseReciept, on pages served from 127.0.0.1.
 ''' </summary>
 Public Class ReceiptTests
-    Implements IDisposable
+    Inherits FreshTest
 
     Private Const LendReceipt As String = "lending/77/printer_friendly/?request_id_list=77"
     Private Const BorrowReceipt As String = "borrowing/88/printer_friendly/?request_id_list=88"
     Private Const Search As String = "borrowing/search/?request_info=88"
     Private Shared ReadOnly NL As String = Environment.NewLine
-
-    Public Sub New()
-        Fresh()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each form As Form In Application.OpenForms.Cast(Of Form).ToList()
-            form.Dispose()
-        Next
-    End Sub
 
     Private Function Open(page As String) As frmWB
         Dim wb As New frmWB()

@@ -1,22 +1,9 @@
-Imports System.Reflection
-Imports Microsoft.VisualBasic.ApplicationServices
-
 ''' <summary>
 ''' The start, the licence screen, the settings screen and the licence rules, with the licence
 ''' service stand-in that always refuses.
 ''' </summary>
 Public Class StartAndSettingsTests
-    Implements IDisposable
-
-    Public Sub New()
-        Fresh()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each form As Form In Application.OpenForms.Cast(Of Form).ToList()
-            form.Dispose()
-        Next
-    End Sub
+    Inherits FreshTest
 
     <Fact>
     Public Sub StartShowsTheLicenceScreenWhenTheLicenceIsRefused()

@@ -1,5 +1,3 @@
-Imports System.Net
-
 ''' <summary>
 ''' Serves the pages under pages/ on 127.0.0.1, keeps the paths asked for, and gives each test
 ''' empty settings, an empty data folder and the "C:\Users\" folder that frmPortalSetup lists.
@@ -81,3 +79,20 @@ Public Module TestSite
         Return browser.Document
     End Function
 End Module
+
+''' <summary>
+''' Each test starts from Fresh() and closes the forms it opened.
+''' </summary>
+Public MustInherit Class FreshTest
+    Implements IDisposable
+
+    Public Sub New()
+        Fresh()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each form As Form In Application.OpenForms.Cast(Of Form).ToList()
+            form.Dispose()
+        Next
+    End Sub
+End Class

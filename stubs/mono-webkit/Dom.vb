@@ -2,9 +2,6 @@
 ' by HtmlAgilityPack the way Internet Explorer shows it to a program: upper-case tag names,
 ' "className" for the class attribute, absolute links and InnerText with line breaks between blocks.
 ' Each class is handed out through EngineProxy as the Mono.WebBrowser.DOM interface it stands for.
-Imports System.Net
-Imports System.Text
-Imports System.Text.RegularExpressions
 
 Namespace Mono.WebKit
     ''' <summary>

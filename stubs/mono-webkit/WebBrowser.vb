@@ -4,11 +4,6 @@
 ' the members that Mono's Windows Forms calls for this program; EngineProxy hands it out as the
 ' Mono.WebBrowser interface it stands for, and every other member of that interface throws
 ' NotSupportedException.
-Imports System.Net
-Imports System.Runtime.Remoting
-Imports System.Runtime.Remoting.Activation
-Imports System.Runtime.Remoting.Messaging
-Imports System.Runtime.Remoting.Proxies
 
 Namespace Mono.WebKit
     ''' <summary>
