@@ -92,6 +92,7 @@ Namespace Mono.WebKit
     Public Class Engine
         Private currentDocument As Document
         Private ReadOnly currentWindow As New Window(Me)
+        Private ReadOnly presentedNavigation As INavigation = CType(EngineProxy.Present(GetType(INavigation), Me), INavigation)
 
         Public Function Load(handle As IntPtr, width As Integer, height As Integer) As Boolean
             Return True
@@ -123,7 +124,7 @@ Namespace Mono.WebKit
         End Property
         Public ReadOnly Property Navigation As INavigation
             Get
-                Return CType(EngineProxy.Present(GetType(INavigation), Me), INavigation)
+                Return presentedNavigation
             End Get
         End Property
 
