@@ -105,7 +105,7 @@ Public Class ReceiptTests
     Public Sub ParseDocSavesEachRequestWithItsCitation()
         Dim wb As New frmWB()
         wb.parseDoc(Load(BorrowReceipt), frmWB.DocType.Receipt_Borrow)
-        Assert.Contains("Citation: Lancet 2026", Data("QDBorrow\QDPBData.txt"))
+        Assert.Contains("Library: Main St (MDUNIV)" & vbCrLf & "Citation: Lancet 2026" & vbCrLf, Data("QDBorrow\QDPBData.txt"))
     End Sub
 
     <Fact>

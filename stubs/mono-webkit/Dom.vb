@@ -172,7 +172,7 @@ Namespace Mono.WebKit
 
         ''' <summary>
         ''' The text with entities decoded, white space collapsed and a line break between blocks and
-        ''' rows; setting it replaces the element's content with that text.
+        ''' rows; setting it replaces the element's content with that text, each line break kept as a br tag.
         ''' </summary>
         Public Property InnerText As String
             Get
@@ -181,8 +181,7 @@ Namespace Mono.WebKit
                 Return text.ToString()
             End Get
             Set(value As String)
-                htmlNode.RemoveAllChildren()
-                htmlNode.AppendChild(htmlNode.OwnerDocument.CreateTextNode(WebUtility.HtmlEncode(value)))
+                htmlNode.InnerHtml = Regex.Replace(WebUtility.HtmlEncode(value), "\r\n?|\n", "<br>")
             End Set
         End Property
 

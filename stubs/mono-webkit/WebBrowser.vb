@@ -19,7 +19,7 @@ Namespace Mono.WebKit
     Public Class EngineProxyAttribute
         Inherits ProxyAttribute
         Public Overrides Function CreateInstance(serverType As Type) As MarshalByRefObject
-            Return CType(New EngineProxy(serverType, GetType(IWebBrowser), New Engine()).GetTransparentProxy(), MarshalByRefObject)
+            Return CType(EngineProxy.Present(GetType(IWebBrowser), New Engine()), MarshalByRefObject)
         End Function
     End Class
 
@@ -27,17 +27,15 @@ Namespace Mono.WebKit
         Inherits RealProxy
         Implements IRemotingTypeInfo
 
-        Private ReadOnly presentedAs As Type
         Private ReadOnly target As Object
 
-        Public Sub New(proxiedType As Type, presentedAs As Type, target As Object)
-            MyBase.New(proxiedType)
-            Me.presentedAs = presentedAs
+        Public Sub New(presentedAs As Type, target As Object)
+            MyBase.New(presentedAs)
             Me.target = target
         End Sub
 
         Public Shared Function Present(presentedAs As Type, target As Object) As Object
-            Return New EngineProxy(presentedAs, presentedAs, target).GetTransparentProxy()
+            Return New EngineProxy(presentedAs, target).GetTransparentProxy()
         End Function
 
         ' A call goes to the target's member of the same name and signature. Events that the target
@@ -59,7 +57,7 @@ Namespace Mono.WebKit
         End Function
 
         Public Function CanCastTo(fromType As Type, o As Object) As Boolean Implements IRemotingTypeInfo.CanCastTo
-            Return fromType.IsAssignableFrom(presentedAs) OrElse fromType.IsAssignableFrom(GetProxiedType())
+            Return fromType.IsAssignableFrom(GetProxiedType())
         End Function
         Public Property TypeName As String Implements IRemotingTypeInfo.TypeName
     End Class
