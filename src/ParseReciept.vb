@@ -101,10 +101,13 @@ Public Class ParseReciept
             Dim resultUrl As String = webLink.GetAttribute("href")
             ' The URL goes into resultPagesProcessed before wait(1). Application.DoEvents can run
             ' another DocumentCompleted during the pause, and the early add stops that pass from
-            ' queuing the same receipt again.
+            ' queuing the same receipt again. The pause lasts until the receipt before has loaded,
+            ' so this navigation does not cancel it.
             If resultUrl.Contains("printer_friendly/?request_id_list") AndAlso Not resultPagesProcessed.Contains(resultUrl) Then
                 resultPagesProcessed.Add(resultUrl)
-                wait(1)
+                Do
+                    wait(1)
+                Loop While RecieptCount > 0 AndAlso WebBrowserReciepts.IsBusy
                 WebBrowserReciepts.Navigate(resultUrl)
                 RecieptCount += 1
             End If
@@ -141,7 +144,9 @@ Public Class ParseReciept
             Dim resultUrl As String = webLink.GetAttribute("href")
             If resultUrl.Contains("printer_friendly/?request_id_list") AndAlso Not resultPagesProcessed.Contains(resultUrl) Then
                 resultPagesProcessed.Add(resultUrl)
-                wait(1)
+                Do
+                    wait(1)
+                Loop While RecieptCount > 0 AndAlso WebBrowserReciepts.IsBusy
                 WebBrowserReciepts.Navigate(resultUrl)
                 RecieptCount += 1
             End If
@@ -359,10 +364,9 @@ Public Class ParseReciept
             oWriter.WriteLine()
             oWriter.WriteLine()
             oWriter.WriteLine()
-            ' The columns are joined with no separator. For example, "Rejected" & "NOS - Not on
-            ' Shelf" is written as "RejectedNOS - Not on Shelf".
-            oWriter.WriteLine("Request #" & "Action" & "Method/Reason")
-            oWriter.WriteLine(requestNumber & statusString)
+            ' The columns are separated by a space, for example "77 Rejected NOS - Not on Shelf".
+            oWriter.WriteLine("Request #" & " " & "Action" & " " & "Method/Reason")
+            oWriter.WriteLine(requestNumber & " " & statusString)
 
 
         End Using
@@ -424,12 +428,12 @@ Public Class ParseReciept
                                         ' Shelf".
                                         If lendUpdateRejectionReasons.Contains(rejectionReason) Then
 
-                                            writeLendUpdates(requestNumber, "Rejected" & rejectionReason, lendUpDate)
+                                            writeLendUpdates(requestNumber, "Rejected " & rejectionReason, lendUpDate)
 
                                         End If
 
                                         If rejectionReason.ToLower.Contains("filled") Then
-                                            writeLendUpdates(requestNumber, "Filled" & rejectionReason, lendUpDate)
+                                            writeLendUpdates(requestNumber, "Filled " & rejectionReason, lendUpDate)
 
 
                                         End If
@@ -510,9 +514,8 @@ Public Class ParseReciept
                     End If
                     If tagstr.Contains("Library:") Then
 
-                        ' The same six-character slice is taken here. A short remainder throws,
-                        ' and this lending row is skipped.
-                        Dim rRoutingReason As String = tagstr.Substring(tagstr.LastIndexOf("(") + 1, 6)
+                        ' The same slice of up to six characters is taken here.
+                        Dim rRoutingReason As String = Mid(tagstr, tagstr.LastIndexOf("(") + 2, 6)
 
                     End If
                     If tagstr.Contains("DOCLINE:") OrElse rowTag.Children(0).GetAttribute("className") = "text-center bold req-special" Then
@@ -641,13 +644,11 @@ Public Class ParseReciept
                         tagstr = tagstr.Insert(tagstr.IndexOf("Citation") + 8, ":")
 
                     End If
-                    If tagstr.Contains("Library:") Then
+                    If tagstr.Contains("Library:") AndAlso tagstr.Contains("(") Then
 
-                        ' This takes the six characters after the last "(", so "(ABCDEF)" gives
-                        ' "ABCDEF". With no "(", LastIndexOf returns -1 and the first six
-                        ' characters are taken. With fewer than six characters left it throws, and
-                        ' the row is skipped.
-                        Dim rRoutingReason As String = tagstr.Substring(tagstr.LastIndexOf("(") + 1, 6)
+                        ' This takes up to six characters after the last "(", so "(ABCDEF)" gives
+                        ' "ABCDEF". A row with no "(" names no library to route to.
+                        Dim rRoutingReason As String = Mid(tagstr, tagstr.LastIndexOf("(") + 2, 6)
                         oWriter.WriteLine("Routing Reason: Routed to " & rRoutingReason)
 
                     End If
@@ -745,8 +746,7 @@ Public Class ParseReciept
                                     oWriter.WriteLine()
                                     oWriter.WriteLine()
                                     oWriter.WriteLine()
-                                    ' lastAction and "on" are joined with no spaces around them.
-                                    oWriter.WriteLine(" " + "DOCLINE Requests Updated - " + lastAction + "on" + convertDateStringToInternationalMMM(lendUpDate))
+                                    oWriter.WriteLine(" " + "DOCLINE Requests Updated - " + lastAction + " on " + convertDateStringToInternationalMMM(lendUpDate))
                                     oWriter.WriteLine(docReqNum)
                                 End If
                             Next

@@ -111,7 +111,7 @@ Public Class frmWB
 
 
         Try
-            ' Only Receipt_Borrow writes anything. Any exception is swallowed.
+            ' Only Receipt_Borrow writes anything. Any exception is logged.
             Select Case dType
                 Case DocType.Receipt_Borrow 'BorrowReceipt
                     elementCollection = doc.GetElementsByTagName("div")
@@ -124,7 +124,9 @@ Public Class frmWB
                         If elmnt.GetAttribute("className") = "request" Then
                             ' The colon goes right after the word: "Citation" at index 40 gives
                             ' index 48. This also changes the text of the page element itself.
-                            elmnt.InnerText = elmnt.InnerText.Insert(elmnt.InnerText.IndexOf("Citation") + 8, ":")
+                            If elmnt.InnerText.Contains("Citation") Then
+                                elmnt.InnerText = elmnt.InnerText.Insert(elmnt.InnerText.IndexOf("Citation") + 8, ":")
+                            End If
                             ' Appends, so each receipt adds a block with blank lines around it.
                             ' gstrMyCDrive must end with a path separator.
                             Dim str As New IO.StreamWriter(destination & strFilename, True)
@@ -136,7 +138,7 @@ Public Class frmWB
                     Next
             End Select
         Catch ex As Exception
-
+            logErr("[parseDoc]" & ex.ToString)
         End Try
     End Sub
     Private Sub wb_NewWindow3(ByRef ppDisp As Object, ByRef Cancel As Boolean, ByVal dwFlags As Long, ByVal bstrUrlContext As String, ByVal bstrUrl As String)

@@ -46,7 +46,7 @@ Public Class ReceiptTests
         Assert.True(wb.btnImport.Visible)
         Dim update As String = Data("QDLoan\LendUpdt.txt")
         Assert.Contains(" DOCLINE Requests Updated - 15-Dec-2026", update)
-        Assert.Contains("77RejectedNOS - Not on Shelf", update)
+        Assert.Contains("Request # Action Method/Reason" & NL & "77 Rejected NOS - Not on Shelf", update)
     End Sub
 
     <Fact>
@@ -97,8 +97,8 @@ Public Class ReceiptTests
         Dim pr As New ParseReciept()
         pr.processLendUpdates(Load(Search))
         Dim update As String = Data("QDLoan\LendUpdt.txt")
-        Assert.Contains(" DOCLINE Requests Updated - CAN - Cancelled by Borroweron14-Dec-2026" & NL & "88", update)
-        Assert.Contains(" DOCLINE Requests Updated - NOS - Not on Shelfon13-Dec-2026" & NL & "77", update)
+        Assert.Contains(" DOCLINE Requests Updated - CAN - Cancelled by Borrower on 14-Dec-2026" & NL & "88", update)
+        Assert.Contains(" DOCLINE Requests Updated - NOS - Not on Shelf on 13-Dec-2026" & NL & "77", update)
     End Sub
 
     <Fact>
