@@ -86,7 +86,6 @@ Public Class ParseReciept
         Catch ex As Exception
             logErr("processprocessLendUpdates(WebBrowserPages.Document)" & ex.ToString)
         End Try
-        Dim aList As New List(Of String)
         Try
             If gstrBorrowCancelData = "Yes" Then
                 Me.findBorrowCancels(WebBrowserPages.Document)
@@ -296,7 +295,6 @@ Public Class ParseReciept
                                             requestNumber = nestedDiv.Parent.Children(0).Children(0).Children(0).Children(0).InnerText
                                         End If
                                         If kid.GetAttribute("className") = "latest-action" Then
-                                            Dim latestActionEl As HtmlElement = kid
                                             requestAction = kid.GetElementsByTagName("span")(1).InnerText.Trim
                                             If requestAction.Trim.Contains("New Docline Request") Then
 
@@ -398,9 +396,7 @@ Public Class ParseReciept
             For Each rowTag In tagList
 
                 Try
-                    Dim ChildEl As HtmlElement
                     Dim tagstr As String = rowTag.InnerText
-                    Dim tagHtml As String = rowTag.InnerHtml
                     Try
                         If rowTag.CanHaveChildren AndAlso
                                         rowTag.Children.Count > 1 AndAlso
@@ -510,12 +506,6 @@ Public Class ParseReciept
                         ' "Citation" is eight characters, so the colon lands right after the first
                         ' occurrence: "Citation Title" becomes "Citation: Title".
                         tagstr = tagstr.Insert(tagstr.IndexOf("Citation") + 8, ":")
-
-                    End If
-                    If tagstr.Contains("Library:") Then
-
-                        ' The same slice of up to six characters is taken here.
-                        Dim rRoutingReason As String = Mid(tagstr, tagstr.LastIndexOf("(") + 2, 6)
 
                     End If
                     If tagstr.Contains("DOCLINE:") OrElse rowTag.Children(0).GetAttribute("className") = "text-center bold req-special" Then
@@ -726,7 +716,7 @@ Public Class ParseReciept
                             For Each CardChildEl As HtmlElement In ResultsDivEl.All
                                 If CardChildEl.GetAttribute("className") = "latest-action" Then
 
-                                    Dim lastNameAction As String = CardChildEl.Children(0).Children(1).InnerText.Trim
+                                    Dim lastAction As String = CardChildEl.Children(0).Children(1).InnerText.Trim
                                     Dim dateTimeEl As HtmlElement = CardChildEl.Children(1).Children(1)
                                     Dim dateTimeLastCommaIndex As Integer = dateTimeEl.InnerText.LastIndexOf(",")
                                     ' This keeps everything before the last comma and removes
@@ -734,12 +724,9 @@ Public Class ParseReciept
                                     ' throws out of this sub, and the Using closes the file.
                                     Dim lendUpDate As String = dateTimeEl.InnerText.Substring(0, dateTimeLastCommaIndex)
                                     lendUpDate = lendUpDate.Replace(".", "")
-                                    ' The request number and link are read by fixed child
+                                    ' The request number is read by fixed child
                                     ' positions, so any change to the card layout throws here.
                                     Dim docReqNum = ResultsDivEl.Children(0).Children(0).Children(1).Children(0).Children(0).Children(0).Children(0).InnerText
-                                    Dim docReqHref =
-                                        ResultsDivEl.Children(0).Children(0).Children(1).Children(0).Children(0).Children(0).GetAttribute("href")
-                                    Dim lastAction As String = lastNameAction.Trim
                                     oWriter.WriteLine()
                                     oWriter.WriteLine()
                                     oWriter.WriteLine()

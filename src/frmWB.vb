@@ -28,7 +28,7 @@ Public Class frmWB
         End If
     End Sub
     Private Sub document_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
-        Dim text As [String] = "In document_PrintPage method."
+        Dim text As String = "In document_PrintPage method."
 
         Dim printFont As New Font("Arial", 35, FontStyle.Regular)
 
@@ -43,11 +43,9 @@ Public Class frmWB
     Private Sub WebBrowser1_DocumentComplete(sender As Object, e As WebBrowserDocumentCompletedEventArgs) Handles WebBrowser1.DocumentCompleted
         On Error Resume Next
         Dim xdoc As HtmlDocument
-        Dim n As Long
 
         xdoc = WebBrowser1.Document
         win = xdoc.Window
-        n = Err.Number
         ' PubMed Central pages fill the primary screen's working area.
         If InStr(1, xdoc.Url.ToString, ".pubmedcentral.", CompareMethod.Text) Then
             Me.Left = 0
@@ -99,12 +97,10 @@ Public Class frmWB
     End Sub
     Public Sub parseDoc(doc As HtmlDocument, dType As DocType)
         Dim destination As String
-        Dim sLoanReq As String
         Dim strFilename As String
 
 
         destination = gstrMyCDrive & "QDBorrow\"
-        sLoanReq = gstrMyCDrive & "QDLoan\"
 
         strFilename = "QDPBData.txt"
         Dim elementCollection As HtmlElementCollection
