@@ -34,7 +34,7 @@ Public Class ParseReciept
     ''' Each URL gets its own new instance and hidden browser, and results arrive through that
     ''' instance's DocumentCompleted handler.
     ''' </summary>
-    Public Shared Function searchResults2(searchPage As HtmlDocument, pageUrl As String, pageDomain As String)
+    Public Shared Function searchResults(searchPage As HtmlDocument, pageUrl As String, pageDomain As String)
         Dim nextPages As New List(Of String)
         nextPages.Add(pageUrl)
         Try
@@ -44,7 +44,7 @@ Public Class ParseReciept
                         nextPages.Add(anchorEl.GetAttribute("href"))
                     End If
                 Catch ex As Exception
-                    logErr("[searchResults2] looks like error getting className from one of the next page elements" & ex.ToString)
+                    logErr("[searchResults] looks like error getting className from one of the next page elements" & ex.ToString)
                 End Try
 
             Next
@@ -60,12 +60,12 @@ Public Class ParseReciept
         Next
     End Function
     Private Sub wait(ByVal seconds As Integer)
-        Dim StartTime As Integer
+        Dim sleeps As Integer
         ' This is seconds * 100 sleeps of 10 ms. Because the loop bound is inclusive, wait(1) runs
         ' 101 iterations, about 1.01 s plus the event-processing time.
-        StartTime = seconds * 100
+        sleeps = seconds * 100
 
-        For i As Integer = 0 To StartTime
+        For i As Integer = 0 To sleeps
             Threading.Thread.Sleep(10)
             ' DoEvents keeps the form and both browsers handling events during the pause, so this
             ' sub and the parse routines can be re-entered before the pause ends.
@@ -84,7 +84,7 @@ Public Class ParseReciept
             End If
 
         Catch ex As Exception
-            logErr("processprocessLendUpdates(WebBrowserPages.Document)" & ex.ToString)
+            logErr("findLendUpdates(WebBrowserPages.Document)" & ex.ToString)
         End Try
         Try
             If gstrBorrowCancelData = "Yes" Then
@@ -92,7 +92,7 @@ Public Class ParseReciept
             End If
 
         Catch ex As Exception
-            logErr("processBorrowCancels(WebBrowserPages.Document)" & ex.ToString)
+            logErr("findBorrowCancels(WebBrowserPages.Document)" & ex.ToString)
         End Try
 
         Dim webLinks As HtmlElementCollection = WebBrowserPages.Document.Links
@@ -127,7 +127,7 @@ Public Class ParseReciept
 
 
         Catch ex As Exception
-            logErr("processprocessLendUpdates(WebBrowserPages.Document)" & ex.ToString)
+            logErr("findLendUpdates(WebBrowserPages.Document)" & ex.ToString)
         End Try
 
         Try
@@ -136,7 +136,7 @@ Public Class ParseReciept
             End If
 
         Catch ex As Exception
-            logErr("processBorrowCancels(WebBrowserPages.Document)" & ex.ToString)
+            logErr("findBorrowCancels(WebBrowserPages.Document)" & ex.ToString)
         End Try
         Dim webLinks As HtmlElementCollection = WebBrowserPages.Document.Links
         For Each webLink As HtmlElement In webLinks
@@ -168,21 +168,21 @@ Public Class ParseReciept
 
     End Sub
 
-    Public Sub writeBorrowCancels2(ByVal requestNumber As String, ByVal dateStr As String)
+    Public Sub writeBorrowCancels(ByVal requestNumber As String, ByVal dateStr As String)
 
         If String.IsNullOrWhiteSpace(requestNumber) Then
-            logErr("request number passed to writeBorrowCancels2 was empty")
+            logErr("request number passed to writeBorrowCancels was empty")
             Exit Sub
         End If
         If String.IsNullOrWhiteSpace(dateStr) Then
-            logErr("dateStr passed to writeBorrowCancels2 was empty")
+            logErr("dateStr passed to writeBorrowCancels was empty")
             Exit Sub
         End If
         Try
             ' If conversion throws, the date text is written as received.
             dateStr = convertDateStringToMachineFormat(dateStr)
         Catch ex As Exception
-            logErr("could not convertDateString(dateStr) in writeBorrowCancels2; dateStr = " & dateStr)
+            logErr("could not convertDateString(dateStr) in writeBorrowCancels; dateStr = " & dateStr)
         End Try
 
         Using oWriter As New IO.StreamWriter(borrowpath & borCancelFile, True)
@@ -196,12 +196,12 @@ Public Class ParseReciept
 
     End Sub
     Public Sub findBorrowCancels(ByVal searchResultsPageDoc As HtmlDocument)
-        Dim bkPg As HtmlElementCollection = searchResultsPageDoc.GetElementsByTagName("div")
+        Dim divTags As HtmlElementCollection = searchResultsPageDoc.GetElementsByTagName("div")
         ' These are declared outside the card loop, so a request number carries over from one card
         ' to the next. The fallback path below runs only while the value is still blank.
         Dim requestNumber As String = "blank"
         Dim requestAction As String = "blank"
-        For Each headTag As HtmlElement In bkPg
+        For Each headTag As HtmlElement In divTags
             If headTag.GetAttribute("className") = "results" Then
                 For Each elnt As HtmlElement In headTag.All
                     If elnt.GetAttribute("className") = "card" Then
@@ -264,11 +264,11 @@ Public Class ParseReciept
     End Sub
     Public Sub findLendUpdates(ByVal searchResultsPageDoc As HtmlDocument)
 
-        Dim bkPg As HtmlElementCollection = searchResultsPageDoc.GetElementsByTagName("div")
+        Dim divTags As HtmlElementCollection = searchResultsPageDoc.GetElementsByTagName("div")
         Dim requestNumber As String = "blank"
         Dim requestAction As String = "blank"
         Dim requestDate As String = "blank"
-        For Each headTag As HtmlElement In bkPg
+        For Each headTag As HtmlElement In divTags
             If headTag.GetAttribute("className") = "results" Then
                 For Each elnt As HtmlElement In headTag.All
                     If elnt.GetAttribute("className") = "card" Then
@@ -339,17 +339,17 @@ Public Class ParseReciept
     Public Sub writeLendUpdates(ByVal requestNumber As String, ByVal statusString As String, ByVal dateStr As String)
 
         If String.IsNullOrWhiteSpace(requestNumber) Then
-            logErr("request number passed to writeBorrowCancels2 was empty")
+            logErr("request number passed to writeLendUpdates was empty")
             Exit Sub
         End If
         If String.IsNullOrWhiteSpace(dateStr) Then
-            logErr("dateStr passed to writeBorrowCancels2 was empty")
+            logErr("dateStr passed to writeLendUpdates was empty")
             Exit Sub
         End If
         Try
             dateStr = convertDateStringToInternationalMMM(dateStr)
         Catch ex As Exception
-            logErr("could not convertDateString(dateStr) in writeBorrowCancels2; dateStr = " & dateStr)
+            logErr("could not convertDateString(dateStr) in writeLendUpdates; dateStr = " & dateStr)
         End Try
 
         Using oWriter As New IO.StreamWriter(lendpath & lendupdatefile, True)
@@ -580,7 +580,7 @@ Public Class ParseReciept
             If listCanceledBorrows.Contains(requestNumber) Then
                 currentRequestDate = cancelUpDate
                 currentRequestNumber = requestNumber
-                writeBorrowCancels2(requestNumber, cancelUpDate)
+                writeBorrowCancels(requestNumber, cancelUpDate)
             End If
         Catch ex As Exception
             validNumber = False

@@ -125,11 +125,11 @@ Public Class frmWB
                             End If
                             ' Appends, so each receipt adds a block with blank lines around it.
                             ' gstrMyCDrive must end with a path separator.
-                            Dim str As New IO.StreamWriter(destination & strFilename, True)
-                            str.WriteLine()
-                            str.Write(elmnt.InnerText)
-                            str.WriteLine()
-                            str.Close()
+                            Dim oWriter As New IO.StreamWriter(destination & strFilename, True)
+                            oWriter.WriteLine()
+                            oWriter.Write(elmnt.InnerText)
+                            oWriter.WriteLine()
+                            oWriter.Close()
                         End If
                     Next
             End Select

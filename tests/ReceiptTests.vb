@@ -79,7 +79,7 @@ Public Class ReceiptTests
 
     <Fact>
     Public Sub SearchResultsOpenEveryOtherPageAndPublicAccessRepeats()
-        ParseReciept.searchResults2(Load(Search), Url(Search), "")
+        ParseReciept.searchResults(Load(Search), Url(Search), "")
         Assert.Contains("/docline/requests/library/LIB/" & Search & "&page=2", Requests)
         Assert.Equal(1, Requests.Where(Function(r) r.Contains(BorrowReceipt)).Count())
         Assert.Contains("Routing Reason: Routed to MDUNIV", Data("QDBorrow\QDPBData.txt"))
